@@ -13,7 +13,6 @@ Imports QRCoder
 Partial Public Class Form1
     Inherits Form
 
-    Private Declare Function InternetGetConnectedState Lib "wininet.dll" (ByRef lpSFlags As Integer, ByVal dwReserved As Integer) As Boolean
     Public WithEvents NotifyIcon1 As NotifyIcon
     Public WithEvents ContextMenuStrip1 As ContextMenuStrip
 
@@ -246,6 +245,9 @@ Partial Public Class Form1
                 ' keeps the form hidden so only the tray icon appears.
                 Me.CreateHandle()
                 value = False
+                ' Mono ticks a form's timers only once the main form has loaded, which it does only
+                ' when first shown, so there the form is shown here and hidden again at once.
+                If Type.GetType("Mono.Runtime") IsNot Nothing Then MyBase.SetVisibleCore(True)
             End If
             MyBase.SetVisibleCore(value)
             NotifyIcon1.Visible = True
@@ -559,6 +561,11 @@ Partial Public Class Form1
             End If
         Catch ex As Exception
         End Try
+    End Sub
+
+    Private Sub ToolStripMenuItem21_Click(sender As Object, e As EventArgs)
+        ' The address that the tooltip shows; the port must match the one given to LocalWebServer.
+        OpenDefaultBrowserInPrivate("http://localhost:10239")
     End Sub
 
     Private Sub SystemEvents_PowerModeChanged(ByVal sender As Object, ByVal e As PowerModeChangedEventArgs)

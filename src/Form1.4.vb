@@ -223,9 +223,18 @@ Partial Public Class Form1
     ' Generates a random 12-character alphanumeric password.
     Private Function GenerateWifiPassword() As String
         ' 36 symbols over 12 positions give 36^12, about 4.7e18 combinations (about 62 bits).
-        ' GetInt32 picks each index uniformly, without modulo bias.
+        ' Each index is picked uniformly, without modulo bias: random bytes from 252 up are
+        ' dropped, so each of the 36 symbols keeps exactly 7 of the 252 byte values left.
         Dim chars = "ABCDEFGHIJKLMNOPQRSTUVWXYZ0123456789".ToCharArray()
-        Return New String(Enumerable.Range(0, 12).[Select](Function(i) chars(RandomNumberGenerator.GetInt32(chars.Length))).ToArray())
+        Dim picked As New List(Of Char)
+        Using rng = RandomNumberGenerator.Create()
+            Dim randomByte(0) As Byte
+            While picked.Count < 12
+                rng.GetBytes(randomByte)
+                If randomByte(0) < 252 Then picked.Add(chars(randomByte(0) Mod chars.Length))
+            End While
+        End Using
+        Return New String(picked.ToArray())
     End Function
 
     ' Returns the full path to the WifiSharePassword.txt file in the TalreTor VPN Edge app data folder
@@ -610,6 +619,84 @@ Partial Public Class Form1
         ' The region is a fixed shape, so it is rebuilt on every resize to follow the new width
         ' and height.
         AddHandler control.Resize, Sub(s, e) updatePath.Invoke()
+    End Sub
+
+    ' Draws the close glyph, a thin X, on the empty close label of the drawn title bar.
+    Private Sub WifiClosePaint(sender As Object, e As PaintEventArgs)
+        Dim closeLabel = DirectCast(sender, Control)
+        Dim cx = closeLabel.Width \ 2
+        Dim cy = closeLabel.Height \ 2
+        e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
+        Using glyphPen As New Pen(closeLabel.ForeColor, 1)
+            e.Graphics.DrawLine(glyphPen, cx - 5, cy - 5, cx + 5, cy + 5)
+            e.Graphics.DrawLine(glyphPen, cx - 5, cy + 5, cx + 5, cy - 5)
+        End Using
+    End Sub
+
+    ' Closes the dialog only; sharing goes on in the background.
+    Private Sub DialogCloseMenuItem_Click(sender As Object, e As EventArgs)
+        _activeWifiShareDialog?.Close()
+    End Sub
+
+    ' StopWifiSharing closes the dialog with OK once sharing has stopped.
+    Private Async Sub DialogStopSharingMenuItem_Click(sender As Object, e As EventArgs)
+        Await StopWifiSharing()
+    End Sub
+
+    ' Centres the dialog on the screen it is shown on.
+    Private Sub WifiHandleCenterForm(sender As Object, e As EventArgs)
+        Dim dialog = DirectCast(sender, Form)
+        Dim area = Screen.FromControl(dialog).WorkingArea
+        dialog.Location = New Point(area.Left + (area.Width - dialog.Width) \ 2, area.Top + (area.Height - dialog.Height) \ 2)
+    End Sub
+
+    ' Colours the open dialog's drawn title bar with Windows' accent colour, or the product colour
+    ' when Windows has none (DWM keeps it as 0xAABBGGRR).
+    Private Sub ApplyAccentBars()
+        Dim dialog = _activeWifiShareDialog
+        If dialog Is Nothing OrElse dialog.IsDisposed Then Return
+        Dim accent As Color = ColorTranslator.FromHtml("#f000b0")
+        Try
+            Using key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\DWM")
+                Dim value = key?.GetValue("AccentColor")
+                If value IsNot Nothing Then
+                    Dim abgr = CInt(value)
+                    accent = Color.FromArgb(abgr And &HFF, (abgr >> 8) And &HFF, (abgr >> 16) And &HFF)
+                End If
+            End Using
+        Catch
+        End Try
+        For Each bar In dialog.Controls.OfType(Of Panel)().Where(Function(p) p.Dock = DockStyle.Top)
+            bar.BackColor = accent
+        Next
+    End Sub
+
+    ' Applies the accent again when Windows' colours change while the dialog is open.
+    Private Sub WifiUserPreferenceChanged(sender As Object, e As Microsoft.Win32.UserPreferenceChangedEventArgs)
+        Dim dialog = _activeWifiShareDialog
+        If dialog Is Nothing OrElse dialog.IsDisposed Then Return
+        If dialog.InvokeRequired Then
+            dialog.BeginInvoke(New Action(AddressOf ApplyAccentBars))
+        Else
+            ApplyAccentBars()
+        End If
+    End Sub
+
+    Private Sub WifiCleanupAccentBars(sender As Object, e As FormClosedEventArgs)
+        RemoveHandler Microsoft.Win32.SystemEvents.UserPreferenceChanged, AddressOf WifiUserPreferenceChanged
+    End Sub
+
+    ' Applies the light or dark colours that Windows' app theme asks for, then the accent bars.
+    Private Sub DialogLoad(sender As Object, e As EventArgs)
+        Dim dialog = DirectCast(sender, Form)
+        If IsDarkModeEnabled() Then
+            dialog.BackColor = Color.FromArgb(32, 32, 32)
+            dialog.ForeColor = Color.White
+        Else
+            dialog.BackColor = Color.FromArgb(243, 243, 243)
+            dialog.ForeColor = Color.Black
+        End If
+        ApplyAccentBars()
     End Sub
 
 End Class

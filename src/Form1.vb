@@ -131,6 +131,36 @@ Partial Public Class Form1
     Private Const SHGSI_ICON As UInteger = &H100
     Private Const SHGSI_SMALLICON As UInteger = &H1
 
+    <System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, CharSet:=System.Runtime.InteropServices.CharSet.Unicode)>
+    Public Structure SHSTOCKICONINFO
+        Public cbSize As UInteger
+        Public hIcon As IntPtr
+        Public iSysImageIndex As Integer
+        Public iIcon As Integer
+        <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, SizeConst:=260)>
+        Public szPath As String
+    End Structure
+
+    ''' <summary>
+    ''' The small UAC shield as a Bitmap, or Nothing when the shell cannot supply it.
+    ''' </summary>
+    Private Function GetUacShieldIcon() As Bitmap
+        Try
+            Dim sii As New SHSTOCKICONINFO()
+            sii.cbSize = CUInt(System.Runtime.InteropServices.Marshal.SizeOf(GetType(SHSTOCKICONINFO)))
+            If SHGetStockIconInfo(SIID_SHIELD, SHGSI_ICON Or SHGSI_SMALLICON, sii) <> 0 OrElse sii.hIcon = IntPtr.Zero Then Return Nothing
+            Try
+                Using shieldIcon As Icon = Icon.FromHandle(sii.hIcon)
+                    Return shieldIcon.ToBitmap()
+                End Using
+            Finally
+                DestroyIcon(sii.hIcon)
+            End Try
+        Catch
+            Return Nothing
+        End Try
+    End Function
+
     'WIFI sharing
     Dim ShareSeparator As ToolStripSeparator
     Dim ShareConnectionItem As ToolStripMenuItem

@@ -10,6 +10,7 @@ Public Class LocalWebServer
     Public Sub New(port As Integer)
         _listener = New HttpListener()
         _listener.Prefixes.Add($"http://127.0.0.1:{port}/")
+        _listener.Prefixes.Add($"http://localhost:{port}/")
     End Sub
 
     Public Sub Start()

@@ -26,7 +26,7 @@ Public Module SettingsPage
         Dim windowsToolsHtml As String = ""
         ' On any other OS, windowsToolsHtml stays empty and its placeholder below adds nothing to
         ' the page.
-        If OperatingSystem.IsWindows() Then
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then
             ' This is an interpolated string, so a literal brace added here must be written twice.
             ' btnBase is placed inside a double-quoted style attribute, so it must never contain a
             ' double quote. newIcon is inserted as element content, so its quoted attributes are

@@ -1,0 +1,21 @@
+#!/bin/sh
+# Starts the tray client here: builds it, then runs it under Mono with the stand-ins of stubs/, on the
+# display in DISPLAY or, without one, on a virtual display (Xvfb), with a tray host (trayer).
+set -e
+cd "$(dirname "$0")"
+dotnet build src/WinFormsApp1.vbproj -nologo -v q
+trap 'kill $(jobs -p) 2>/dev/null' EXIT
+if [ -z "${DISPLAY:-}" ]; then
+    export DISPLAY=:99
+    Xvfb "$DISPLAY" -screen 0 1280x800x24 >/dev/null 2>&1 &
+    sleep 1
+fi
+trayer --edge bottom --align right --widthtype pixel --width 200 --heighttype pixel --height 32 >/dev/null 2>&1 &
+
+# Windows always has the Run key that the first start writes autostart into; Mono's registry starts empty.
+mkdir -p "$HOME/.mono/registry/CurrentUser/software/microsoft/windows/currentversion/run"
+state="$HOME/.local/state/vpn-edge"
+mkdir -p "$state/eventlog" "$state/ras"
+export PATH="$PWD/stubs/bin:$PATH" MONO_IOMAP=all MONO_EVENTLOG_TYPE="local:$state/eventlog" RAS_STANDIN_STATE="$state/ras"
+cd src/bin/Debug/net48
+mono WinFormsApp1.exe

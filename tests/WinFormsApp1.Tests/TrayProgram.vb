@@ -1,0 +1,51 @@
+Imports System.Net.Http
+Imports System.Threading
+Imports System.Windows.Forms
+
+''' <summary>
+''' Runs the tray program as its entry point does, Form1.Main on a UI thread of its own, and hands
+''' the tests its form and its dashboard.
+''' </summary>
+Public Module TrayProgram
+    Public Const Dashboard As String = "http://127.0.0.1:10239"
+    Public ReadOnly Http As New HttpClient() With {.Timeout = TimeSpan.FromSeconds(30)}
+    Public Form As Form1
+    Private _uiThread As Thread
+
+    Public Sub Start()
+        Dim started As Form1 = Nothing
+        ' My.Forms keeps one default instance per thread: the one that Main runs on this thread.
+        _uiThread = New Thread(Sub()
+                                   started = WinFormsApp1.My.MyProject.Forms.Form1
+                                   Form1.Main()
+                               End Sub) With {.IsBackground = True}
+        _uiThread.SetApartmentState(ApartmentState.STA)
+        _uiThread.Start()
+        Form = WaitFor(Function() started, "Form1 never opened")
+        WaitFor(Function() OnUi(Function() Form.Timer1.Enabled), "start-up never reached Timer1")
+    End Sub
+
+    ''' <summary>
+    ''' Closes the form as Exit does, which ends Form1.Main.
+    ''' </summary>
+    Public Sub [Stop]()
+        If Form Is Nothing Then Return
+        Form.Invoke(New Action(AddressOf Form.Close))
+        Assert.That(_uiThread.Join(TimeSpan.FromSeconds(20)), "Form1.Main did not end")
+        Form = Nothing
+    End Sub
+
+    Public Function OnUi(Of T)(read As Func(Of T)) As T
+        Return DirectCast(Form.Invoke(read), T)
+    End Function
+
+    Public Function WaitFor(Of T)(probe As Func(Of T), failure As String, Optional seconds As Integer = 30) As T
+        Dim deadline = DateTime.UtcNow.AddSeconds(seconds)
+        Do
+            Dim value = probe()
+            If value IsNot Nothing AndAlso Not value.Equals(False) Then Return value
+            If DateTime.UtcNow > deadline Then Assert.Fail(failure)
+            Thread.Sleep(100)
+        Loop
+    End Function
+End Module

@@ -4,13 +4,26 @@
 set -e
 cd "$(dirname "$0")"
 dotnet build src/WinFormsApp1.vbproj -nologo -v q
-trap 'kill $(jobs -p) 2>/dev/null' EXIT
+dotnet build stubs/telemetry -nologo -v q
+started=""
+trap 'kill $started 2>/dev/null' EXIT
+
+# The provider's "what is my IP" service (stubs/telemetry). Its setup needs root; the tray asks it
+# at start-up, so the program starts once it serves (or has found one serving already).
+mono stubs/telemetry/bin/Debug/net48/Telemetry.exe >/tmp/vpn-edge-telemetry.log 2>&1 &
+telemetry=$!
+started="$started $telemetry"
+while kill -0 "$telemetry" 2>/dev/null && ! grep -q "serving" /tmp/vpn-edge-telemetry.log; do
+    sleep 0.5
+done
 if [ -z "${DISPLAY:-}" ]; then
     export DISPLAY=:99
     Xvfb "$DISPLAY" -screen 0 1280x800x24 >/dev/null 2>&1 &
+    started="$started $!"
     sleep 1
 fi
 trayer --edge bottom --align right --widthtype pixel --width 200 --heighttype pixel --height 32 >/dev/null 2>&1 &
+started="$started $!"
 
 # Windows always has the Run key that the first start writes autostart into; Mono's registry starts empty.
 mkdir -p "$HOME/.mono/registry/CurrentUser/software/microsoft/windows/currentversion/run"

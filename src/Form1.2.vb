@@ -122,6 +122,8 @@ Partial Public Class Form1
                 Dim request2 = DirectCast(WebRequest.Create("https://service.example/telemetry/telemetry.php"), HttpWebRequest)
                 Dim response2 = DirectCast(request2.GetResponse(), HttpWebResponse)
                 Dim cont = New StreamReader(response2.GetResponseStream()).ReadToEnd
+                ' Closed, or it holds one of the two connections allowed to the host.
+                response2.Close()
                 ' connectiontype is compared by its exact text here, in FormClosing and on resume,
                 ' so a wording change must be made in every assignment and comparison together.
                 If connectiontype = "Local system is in not connected state" Then
@@ -343,6 +345,7 @@ Partial Public Class Form1
             Dim request2 = DirectCast(WebRequest.Create("https://service.example/telemetry/telemetry.php"), HttpWebRequest)
             Dim response2 = DirectCast(request2.GetResponse(), HttpWebResponse)
             Dim cont = New StreamReader(response2.GetResponseStream()).ReadToEnd
+            response2.Close()
 
             NotifyIcon1.Text = "VPN Edge Service" & Environment.NewLine & "http://localhost:10239"
             ToolStripMenuItem16.Visible = True
@@ -640,6 +643,7 @@ Partial Public Class Form1
                     Dim request2 = DirectCast(WebRequest.Create("https://service.example/telemetry/telemetry.php"), HttpWebRequest)
                     Dim response2 = DirectCast(request2.GetResponse(), HttpWebResponse)
                     Dim cont = New StreamReader(response2.GetResponseStream()).ReadToEnd
+                    response2.Close()
 
                     NotifyIcon1.Text = "VPN Edge Service" & Environment.NewLine & "http://localhost:10239"
 

@@ -5,6 +5,7 @@ set -e
 cd "$(dirname "$0")"
 dotnet build src/WinFormsApp1.vbproj -nologo -v q
 dotnet build stubs/telemetry -nologo -v q
+dotnet build stubs/rasdial -nologo -v q
 started=""
 trap 'kill $started 2>/dev/null' EXIT
 
@@ -27,6 +28,10 @@ started="$started $!"
 
 # Windows always has the Run key that the first start writes autostart into; Mono's registry starts empty.
 mkdir -p "$HOME/.mono/registry/CurrentUser/software/microsoft/windows/currentversion/run"
+# The default browser: the msedge.exe stand-in, which hands addresses on to $BROWSER or xdg-open.
+choice="$HOME/.mono/registry/CurrentUser/software/microsoft/windows/shell/associations/urlassociations/https/userchoice"
+mkdir -p "$choice"
+printf '<values>\n<value name="ProgId"\ntype="string">MSEdgeHTM</value>\n</values>\n' > "$choice/values.xml"
 state="$HOME/.local/state/vpn-edge"
 mkdir -p "$state/eventlog" "$state/ras"
 export PATH="$PWD/stubs/bin:$PATH" MONO_IOMAP=all MONO_EVENTLOG_TYPE="local:$state/eventlog" RAS_STANDIN_STATE="$state/ras"

@@ -1,5 +1,5 @@
 Imports System.IO
-Imports System.Net.Sockets
+Imports System.Net
 Imports System.Threading
 
 ''' <summary>
@@ -29,10 +29,10 @@ Public Module TelemetryServer
 
     Private Function Answers() As Boolean
         Try
-            Using client As New TcpClient()
-                client.Connect("127.0.0.1", 443)
-                Return True
-            End Using
+            Dim request = WebRequest.Create("https://service.example/telemetry/telemetry.php")
+            request.Timeout = 5000
+            request.GetResponse().Close()
+            Return True
         Catch
             Return False
         End Try

@@ -30,7 +30,7 @@ Public Module TrayProgram
     ''' </summary>
     Public Sub [Stop]()
         If Form Is Nothing Then Return
-        Form.Invoke(New Action(AddressOf Form.Close))
+        If Not Form.IsDisposed Then Form.Invoke(New Action(AddressOf Form.Close))
         Assert.That(_uiThread.Join(TimeSpan.FromSeconds(20)), "Form1.Main did not end")
         Form = Nothing
     End Sub

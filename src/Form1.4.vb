@@ -106,24 +106,20 @@ Partial Public Class Form1
             Dim wifiShareItem As New ToolStripMenuItem("Share my connection over Wi-Fi")
             ' Checked only on the adapter that the stored state says is being shared.
             wifiShareItem.Checked = _isWifiSharingActive AndAlso adapter.Name = _activeAdapterName
-            ' Copied per iteration so each click handler opens the dialog for its own adapter.
+            ' Copied per iteration so each click handler shares its own adapter.
             Dim wifiAdapterName As String = adapter.Name
 
             AddHandler wifiShareItem.Click, Sub(s, e)
-                                                ' ── Launch the custom Wi-Fi share dialog on the UI thread ─────────
-                                                Dim sharedSsid = $"VPNEDGE-<vpnid>"
-                                                Dim sharedPassword = "91cd5c8861c3"
+                                                ' ── Start Wi-Fi sharing on the UI thread; it then shows the dialog ─────────
                                                 ' Click handlers can be raised off the UI thread;
-                                                ' Invoke moves the dialog onto the context menu's
+                                                ' Invoke moves the start onto the context menu's
                                                 ' thread.
                                                 If ContextMenuStrip1 IsNot Nothing AndAlso ContextMenuStrip1.InvokeRequired Then
                                                     ContextMenuStrip1.Invoke(Sub()
-                                                                                 'Launch the custom form from below
-                                                                                 ShowWifiShareDialog(sharedSsid, sharedPassword, wifiAdapterName)
+                                                                                 StartWifiSharingAndShowQr(wifiAdapterName)
                                                                              End Sub)
                                                 Else
-                                                    'Launch the custom form from below
-                                                    ShowWifiShareDialog(sharedSsid, sharedPassword, wifiAdapterName)
+                                                    StartWifiSharingAndShowQr(wifiAdapterName)
                                                 End If
                                             End Sub
 

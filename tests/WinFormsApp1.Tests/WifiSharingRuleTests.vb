@@ -21,4 +21,13 @@ Public Class WifiSharingRuleTests
         Assert.That(counts.Count, [Is].EqualTo(36))
         Assert.That(counts.Values, [Is].All.InRange(880, 1120))
     End Sub
+
+    <Test>
+    Public Sub QrCodeFieldsEscapeTheirSpecialCharactersOnce()
+        Dim form As New Form1()
+        Assert.That(CallPrivate(Of String)(form, "EscapeWifiQr", "a;b"), [Is].EqualTo("a\;b"))
+        Assert.That(CallPrivate(Of String)(form, "EscapeWifiQr", "\;"), [Is].EqualTo("\\\;"))
+        Assert.That(CallPrivate(Of String)(form, "EscapeWifiQr", "PC:""1"",2"), [Is].EqualTo("PC\:\""1\""\,2"))
+        Assert.That(CallPrivate(Of String)(form, "EscapeWifiQr", "VPNEDGE-HOST"), [Is].EqualTo("VPNEDGE-HOST"))
+    End Sub
 End Class

@@ -8,6 +8,7 @@ Imports System.Windows.Forms
 ''' </summary>
 Public Module TrayProgram
     Public Const Dashboard As String = "http://127.0.0.1:10239"
+    Public Const TelemetryUrl As String = "https://service.example/telemetry/telemetry.php"
     Public ReadOnly Http As New HttpClient() With {.Timeout = TimeSpan.FromSeconds(30)}
     Public Form As Form1
     Private _uiThread As Thread

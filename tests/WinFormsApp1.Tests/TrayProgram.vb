@@ -12,17 +12,30 @@ Public Module TrayProgram
     Public ReadOnly Http As New HttpClient() With {.Timeout = TimeSpan.FromSeconds(30)}
     Public Form As Form1
     Private _uiThread As Thread
+    Private _started As Form1
+    Private ReadOnly MainRequested As New AutoResetEvent(False)
+    Private ReadOnly MainEnded As New AutoResetEvent(False)
 
     Public Sub Start()
-        Dim started As Form1 = Nothing
-        ' My.Forms keeps one default instance per thread: the one that Main runs on this thread.
-        _uiThread = New Thread(Sub()
-                                   started = WinFormsApp1.My.MyProject.Forms.Form1
-                                   Form1.Main()
-                               End Sub) With {.IsBackground = True}
-        _uiThread.SetApartmentState(ApartmentState.STA)
-        _uiThread.Start()
-        Form = WaitFor(Function() started, "Form1 never opened")
+        ' Mono's Windows Forms posts every completion (BackgroundWorker, Await) to the thread that made
+        ' the first window, so each start runs Main on one UI thread that lives as long as the tests.
+        If _uiThread Is Nothing Then
+            _uiThread = New Thread(Sub()
+                                       Do
+                                           MainRequested.WaitOne()
+                                           ' My.Forms keeps one default instance per thread: the one that Main runs.
+                                           _started = WinFormsApp1.My.MyProject.Forms.Form1
+                                           Form1.Main()
+                                           MainEnded.Set()
+                                       Loop
+                                   End Sub) With {.IsBackground = True}
+            _uiThread.SetApartmentState(ApartmentState.STA)
+            _uiThread.Start()
+        End If
+        _started = Nothing
+        MainRequested.Set()
+        ' Invoke needs the window handle, which Main creates after My.Forms has made the form.
+        Form = WaitFor(Function() If(_started IsNot Nothing AndAlso _started.IsHandleCreated, _started, Nothing), "Form1 never opened")
         WaitFor(Function() OnUi(Function() Form.Timer1.Enabled), "start-up never reached Timer1")
     End Sub
 
@@ -32,7 +45,7 @@ Public Module TrayProgram
     Public Sub [Stop]()
         If Form Is Nothing Then Return
         If Not Form.IsDisposed Then Form.Invoke(New Action(AddressOf Form.Close))
-        Assert.That(_uiThread.Join(TimeSpan.FromSeconds(20)), "Form1.Main did not end")
+        Assert.That(MainEnded.WaitOne(TimeSpan.FromSeconds(20)), "Form1.Main did not end")
         Form = Nothing
     End Sub
 

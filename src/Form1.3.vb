@@ -267,7 +267,7 @@ Partial Public Class Form1
             ' created only when the name resolves. If it does not resolve, no file is written.
             myProcess.StartInfo = New ProcessStartInfo() With {
                         .FileName = "cmd.exe",
-                        .Arguments = """/C FOR /F ""tokens=2 delims= "" %A in ('2^>NUL NSLOOKUP doh-dns.portal.example ^| FINDSTR /C:"":    ""') do ECHO %A > " & tempFileMy & """""", .UseShellExecute = True,
+                        .Arguments = """/C FOR /F ""tokens=2 delims= "" %A in ('2^>NUL NSLOOKUP doh-dns.portal.example ^| FINDSTR /C:"":    ""') do ECHO %A > " & tempFileMy & """", .UseShellExecute = True,
                         .WindowStyle = ProcessWindowStyle.Hidden
                         }
             myProcess.Start()

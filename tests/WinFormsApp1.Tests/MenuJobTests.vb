@@ -48,6 +48,8 @@ Public Class MenuJobTests
         Assert.That(OnUi(Function() Form.ToolStripMenuItem7.Enabled), [Is].False)
         ' The local address item shows only after the VPN branch, balloon included, has run through.
         Assert.That(OnUi(Function() Form.ToolStripMenuItem17.Available), [Is].True)
+        ' Timer3 asks for the DNS name every 10 s; it does not resolve here, so the label follows the connection.
+        WaitFor(Function() OnUi(Function() Form.ToolStripMenuItem19.Text = "Secure DNS resolutiton provided by TalreTor VPN Edge"), "the DNS item never read the VPN text")
     End Sub
 
     <Test, Order(2)>
@@ -57,6 +59,7 @@ Public Class MenuJobTests
         Assert.That(RasClientEvents(), [Is].EqualTo({20225L, 20226L}))
         WaitFor(Function() OnUi(Function() Form.ToolStripMenuItem7.Enabled), "the tray never left the VPN")
         Assert.That(Form1.connectiontype, [Is].EqualTo(Lan))
+        WaitFor(Function() OnUi(Function() Form.ToolStripMenuItem19.Text = "DNS resolutiton not secured"), "the DNS item kept the VPN text")
     End Sub
 
     <Test, Order(3)>

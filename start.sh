@@ -37,3 +37,8 @@ mkdir -p "$state/eventlog" "$state/ras"
 export PATH="$PWD/stubs/bin:$PATH" MONO_IOMAP=all MONO_EVENTLOG_TYPE="local:$state/eventlog" RAS_STANDIN_STATE="$state/ras"
 cd src/bin/Debug/net48
 mono WinFormsApp1.exe
+# "Restart as administrator" starts a new instance of this build and ends this one: the helpers stay
+# until the last instance has ended ([.] keeps grep from finding its own command line).
+while grep -qs "$PWD/WinFormsApp1[.]exe" /proc/[0-9]*/cmdline; do
+    sleep 1
+done

@@ -34,8 +34,9 @@ Public Module TrayProgram
         End If
         _started = Nothing
         MainRequested.Set()
-        ' Invoke needs the window handle, which Main creates after My.Forms has made the form.
-        Form = WaitFor(Function() If(_started IsNot Nothing AndAlso _started.IsHandleCreated, _started, Nothing), "Form1 never opened")
+        ' Mono runs Invoke on the caller's own thread until it has recorded the form's UI thread, which
+        ' it does once HandleCreated has run: until then the form is not asked anything.
+        Form = WaitFor(Function() If(_started IsNot Nothing AndAlso _started.InvokeRequired, _started, Nothing), "Form1 never opened")
         WaitFor(Function() OnUi(Function() Form.Timer1.Enabled), "start-up never reached Timer1")
     End Sub
 

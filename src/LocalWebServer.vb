@@ -6,6 +6,9 @@ Imports WinFormsApp1.Pages
 Public Class LocalWebServer
     Private ReadOnly _listener As HttpListener
     Private _listenThread As Thread
+    ' Handed only to the dashboard's own pages, which another site cannot read, so a request that
+    ' starts a program must carry it.
+    Public Shared ReadOnly RequestToken As String = Guid.NewGuid().ToString("N")
 
     Public Sub New(port As Integer)
         _listener = New HttpListener()
@@ -39,6 +42,10 @@ Public Class LocalWebServer
             Dim path As String = context.Request.Url.AbsolutePath
             Dim content As String = ""
             Dim contentType As String = "text/html"
+            If (path = "/api/restart-admin" OrElse path.StartsWith("/sys/")) AndAlso context.Request.QueryString("token") <> RequestToken Then
+                context.Response.StatusCode = 403
+                Return
+            End If
 
             If path = "/api/network-data" Then
                 Dim data = New With {
@@ -229,6 +236,7 @@ self.addEventListener('fetch', (event) => {{
             context.Response.ContentLength64 = buffer.Length
             context.Response.OutputStream.Write(buffer, 0, buffer.Length)
         Catch ex As Exception
+            context.Response.StatusCode = 500
         Finally
             context.Response.Close()
         End Try

@@ -142,7 +142,7 @@ Public Module SettingsPage
         Dim html As String = $"
             <script>
                 function runCommand(endpoint) {{
-                    fetch(endpoint).catch(err => console.error(err));
+                    fetch(endpoint + '?token={LocalWebServer.RequestToken}').catch(err => console.error(err));
                 }}
             </script>
 

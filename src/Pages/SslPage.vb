@@ -54,7 +54,7 @@ Public Module SslPage
 
         <script>
             function restartAsAdmin() {{
-                fetch('/api/restart-admin')
+                fetch('/api/restart-admin?token={LocalWebServer.RequestToken}')
                     .then(response => response.json())
                     .then(result => {{ if (!result.success) alert(result.error); }})
                     .catch(err => console.error(err));

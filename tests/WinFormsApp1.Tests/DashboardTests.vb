@@ -39,11 +39,24 @@ Public Class DashboardTests
 
     <Test>
     Public Sub EndpointsAnswerWithTheirContentTypes()
-        For Each endpoint In {("/icon.svg", "image/svg+xml"), ("/service-worker.js", "application/javascript"), ("/api/public-ip", "text/plain"), ("/sys/about", "text/plain")}
+        For Each endpoint In {("/icon.svg", "image/svg+xml"), ("/service-worker.js", "application/javascript"), ("/api/public-ip", "text/plain")}
             Using response = Http.GetAsync(Dashboard & endpoint.Item1).Result
                 Assert.That(response.IsSuccessStatusCode, endpoint.Item1)
                 Assert.That(response.Content.Headers.ContentType.MediaType, [Is].EqualTo(endpoint.Item2), endpoint.Item1)
             End Using
         Next
+    End Sub
+
+    <Test>
+    Public Sub SystemToolsStartOnlyWithThePagesToken()
+        Dim page = Http.GetStringAsync(Dashboard & "/").Result
+        Dim token = Text.RegularExpressions.Regex.Match(page, "restart-admin\?token=(\w+)'").Groups(1).Value
+        Using response = Http.GetAsync(Dashboard & "/sys/about?token=" & token).Result
+            Assert.That(response.Content.ReadAsStringAsync().Result, [Is].EqualTo("OK"))
+        End Using
+        ' A page of another site cannot read the token.
+        Using response = Http.GetAsync(Dashboard & "/sys/about").Result
+            Assert.That(response.StatusCode, [Is].EqualTo(Net.HttpStatusCode.Forbidden))
+        End Using
     End Sub
 End Class

@@ -27,8 +27,11 @@ Partial Public Class Form1
         ' Do some time-consuming work on this thread.
 
         Try
-            ToolStripMenuItem9.Text = "Processing ..."
-            ToolStripMenuItem9.Enabled = False
+            ' The menu belongs to the UI thread, so it is changed there.
+            Invoke(Sub()
+                       ToolStripMenuItem9.Text = "Processing ..."
+                       ToolStripMenuItem9.Enabled = False
+                   End Sub)
             Dim connection As Date = Nothing
             Dim disconnection As Date = Nothing
             Dim VPNEvents As New List(Of TalreTorVPNEdgeEvents)
@@ -70,6 +73,7 @@ Partial Public Class Form1
                     disconnection = logentry.TimeGenerated.ToUniversalTime()
                 End If
             Next
+            appLog.Dispose()
             ' Serialize the list of VPN events to JSON
             Dim jsonList As String = JsonConvert.SerializeObject(VPNEvents)
             ' The event list travels base64-encoded in the query string. The "#events" fragment
@@ -81,8 +85,10 @@ Partial Public Class Form1
         Catch ex As Exception
             ' Ignore errors
         Finally
-            ToolStripMenuItem9.Text = "Events"
-            ToolStripMenuItem9.Enabled = True
+            Invoke(Sub()
+                       ToolStripMenuItem9.Text = "Events"
+                       ToolStripMenuItem9.Enabled = True
+                   End Sub)
         End Try
         NotifyIcon1.ContextMenuStrip = ContextMenuStrip1
     End Sub
@@ -272,16 +278,17 @@ Partial Public Class Form1
                         }
             myProcess.Start()
             myProcess.WaitForExit()
+            myProcess.Dispose()
             Try
                 ' A missing file throws here, and the catch treats that as "name not resolved".
                 ' The text that was read is not used, only whether the read succeeds.
                 Dim output As String = File.ReadAllText(tempFileMy)
-                ToolStripMenuItem19.Text = "Secure DNS resolutiton provided by TalreTor DNS over HTTPS"
+                Invoke(Sub() ToolStripMenuItem19.Text = "Secure DNS resolutiton provided by TalreTor DNS over HTTPS")
             Catch ex As Exception
                 If connectiontype = "Local system uses a VPN to connect to the Internet" Then
-                    ToolStripMenuItem19.Text = "Secure DNS resolutiton provided by TalreTor VPN Edge"
+                    Invoke(Sub() ToolStripMenuItem19.Text = "Secure DNS resolutiton provided by TalreTor VPN Edge")
                 Else
-                    ToolStripMenuItem19.Text = "DNS resolutiton not secured"
+                    Invoke(Sub() ToolStripMenuItem19.Text = "DNS resolutiton not secured")
                 End If
 
             End Try
@@ -289,7 +296,7 @@ Partial Public Class Form1
             ' File.Delete does not throw when the file was never created.
             System.IO.File.Delete(tempFileMy)
         Catch ex As Exception
-            ToolStripMenuItem19.Text = "DNS resolutiton not secured"
+            Invoke(Sub() ToolStripMenuItem19.Text = "DNS resolutiton not secured")
         End Try
 
     End Sub

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Text
 Imports System.Text.Json
 Imports System.Threading
@@ -13,8 +12,14 @@ Public Class EventPairingTests
     Private Const Disconnected As Integer = 20226
 
     <OneTimeSetUp>
-    Public Sub InstallRecorders()
+    Public Sub StartProgram()
         Recorders.Install()
+        TrayProgram.Start()
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub StopProgram()
+        TrayProgram.Stop()
     End Sub
 
     <SetUp>
@@ -33,12 +38,15 @@ Public Class EventPairingTests
     End Function
 
     ''' <summary>
-    ''' Runs the Events item's work and returns the sessions it handed to the browser, as (login, logout).
+    ''' Clicks the Events item and returns the sessions it handed to the browser, as (login, logout).
     ''' </summary>
     Private Shared Function Sessions() As List(Of (Date, Date))
         Dim before = Recorders.Started(0).Length
-        Dim form As New Form1()
-        GetType(Form1).GetMethod("BackgroundWorker1_DoWork", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(form, {Nothing, Nothing})
+        WaitFor(Function() Not Form.BackgroundWorker1.IsBusy, "the last Events run never ended")
+        OnUi(Function()
+                 Form.ToolStripMenuItem9.PerformClick()
+                 Return True
+             End Function)
         Dim address = Recorders.Started(before + 1).Last().Split(" "c)(1)
         Dim events = address.Substring(address.IndexOf("=") + 1).Replace("#events", "")
         Using json = JsonDocument.Parse(Encoding.UTF8.GetString(Convert.FromBase64String(events)))

@@ -64,6 +64,8 @@ Public Class MenuJobTests
 
     <Test, Order(3)>
     Public Sub EventsHandTheBrowserTheSessionsOfTheLog()
+        Dim changedOffTheUiThread As New List(Of Boolean)
+        AddHandler Form.ToolStripMenuItem9.TextChanged, Sub() changedOffTheUiThread.Add(Form.InvokeRequired)
         Click(Function() Form.ToolStripMenuItem9)
         Dim browserStart = Recorders.Started(1).Last().Split(" "c)
         Assert.That(browserStart(0), [Is].EqualTo("msedge.exe"))
@@ -75,6 +77,9 @@ Public Class MenuJobTests
             Dim session = sessions.RootElement(0)
             Assert.That(session.GetProperty("ConnectionDateLogout").GetDateTime(), [Is].GreaterThan(session.GetProperty("ConnectionDateLogin").GetDateTime()))
         End Using
+        ' "Processing ..." and back to "Events", both on the menu's own thread.
+        WaitFor(Function() OnUi(Function() changedOffTheUiThread.Count = 2), "the item never read Events again")
+        Assert.That(changedOffTheUiThread, [Is].EqualTo({False, False}))
     End Sub
 
     <Test, Order(4)>

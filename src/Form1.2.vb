@@ -674,10 +674,10 @@ Partial Public Class Form1
 
     Private Sub ToolStripMenuItem6_Click(sender As Object, e As EventArgs)
         Dim strToUse As String
-        strToUse = "TalreTor VPN Edge Root CA.cer"
-        ' The file name is relative, so it is found only in the working directory that explorer
-        ' inherits.
-        Process.Start("explorer.exe", strToUse)
+        ' The certificate is installed beside the program, which a start at logon does not take as
+        ' its working directory.
+        strToUse = Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location), "TalreTor VPN Edge Root CA.cer")
+        Process.Start("explorer.exe", """" & strToUse & """")
     End Sub
 
     Private Sub ToolStripMenuItem7_Click(sender As Object, e As EventArgs)

@@ -103,10 +103,14 @@ Public Class MenuJobTests
     <Test, Order(5)>
     Public Sub RootCaItemHandsTheCertificateToTheShell()
         Dim before = Recorders.Started(1).Length
+        ' Started at logon, the program does not run in its own folder.
+        Environment.CurrentDirectory = Path.GetTempPath()
         Click(Function() Form.ToolStripMenuItem6)
         Dim shellStart = Recorders.Started(before + 1).Last()
-        Assert.That(shellStart, [Is].EqualTo("explorer.exe TalreTor VPN Edge Root CA.cer"))
-        Assert.That(File.Exists("TalreTor VPN Edge Root CA.cer"))
+        StringAssert.StartsWith("explorer.exe ", shellStart)
+        Dim certificate = shellStart.Substring("explorer.exe ".Length)
+        Assert.That(Path.GetFileName(certificate), [Is].EqualTo("TalreTor VPN Edge Root CA.cer"))
+        Assert.That(File.Exists(certificate), certificate)
     End Sub
 
     <Test, Order(6)>

@@ -151,6 +151,8 @@ Public Module MapPage
                         callback(data);
                     }}).fail(function() {{
                         console.warn(""API Lookup failed for IP: "" + ip);
+                        // Without coordinates only the device position pin can still be drawn.
+                        callback({{}});
                     }});
                 }}
             }}

@@ -54,10 +54,12 @@ Public Module MyComputerPage
         ' Written into the second tspan of label B, which is placed 1.2em below the gateway host
         ' name line.
         Dim displayPublicIpJs As String = System.Web.HttpUtility.JavaScriptStringEncode(displayPublicIp)
-        ' Any value containing a dot is taken as an IPv4 address and shown as connected. The exact
+        ' The adapter status, which can be an error message, encoded in the same way for the script.
+        Dim talreTorVpnIpJs As String = System.Web.HttpUtility.JavaScriptStringEncode(talreTorVpnIp)
+        ' Only an IP address is shown as connected. The exact
         ' text "Not connected" shows the ready message. Every other status string, such as
         ' "Disconnected" or "No IP Assigned", is shown to the user as it stands.
-        Dim vpnStatusText As String = If(talreTorVpnIp.Contains("."), "Connected to VPN Edge server", If(talreTorVpnIp = "Not connected", "Ready to connect to VPN Edge server", talreTorVpnIp))
+        Dim vpnStatusText As String = If(IPAddress.TryParse(talreTorVpnIp, Nothing), "Connected to VPN Edge server", If(talreTorVpnIp = "Not connected", "Ready to connect to VPN Edge server", talreTorVpnIp))
 
         Dim allAdapterIPs As String = GetAllAdapterIPs()
 
@@ -755,7 +757,7 @@ Public Module MyComputerPage
 
             
             if (nodeE) {{
-                if ('{talreTorVpnIp}' != 'Not connected') {{
+                if ('{talreTorVpnIpJs}' != 'Not connected') {{
                     nodeE.innerHTML = '<g transform=""translate(-30, -30)""><svg class=""page-icon"" width=""62"" height=""62"" version=""1.1"" xmlns=""http://www.w3.org/2000/svg"" xmlns:xlink=""http://www.w3.org/1999/xlink"" x=""0px"" y=""0px"" viewBox=""0 0 48 48"" style=""enable-background:new 0 0 48 48;"" xml:space=""preserve""><g id=""network_card""><polyline style=""fill:none;stroke:currentColor;stroke-width:2;stroke-linecap:round;stroke-linejoin:round;stroke-miterlimit:10;"" points=""6.5,41.5 6.5,7.5 2.5,7.5 	""/><rect x=""29.5"" y=""20.5"" style=""fill:none;stroke:currentColor;stroke-width:2;stroke-linejoin:round;stroke-miterlimit:10;"" width=""8"" height=""8""/><polyline style=""fill:none;stroke:currentColor;stroke-width:2;stroke-linejoin:round;stroke-miterlimit:10;"" points=""6.5,20.5 12.5,20.5 12.5,28.5 6.5,28.5 	""/><line style=""fill:none;stroke:currentColor;stroke-width:2;stroke-linecap:round;stroke-linejoin:round;stroke-miterlimit:10;"" x1=""18.5"" y1=""20.5"" x2=""22.5"" y2=""20.5""/><line style=""fill:none;stroke:currentColor;stroke-width:2;stroke-linecap:round;stroke-linejoin:round;stroke-miterlimit:10;"" x1=""18.5"" y1=""26.5"" x2=""22.5"" y2=""26.5""/><path style=""fill:none;stroke:currentColor;stroke-width:3;stroke-linejoin:round;stroke-miterlimit:10;"" d=""M6.5,14.5h35c1.1,0,2,0.9,2,2v16c0,1.1-0.9,2-2,2h-2v4h-17v-4h-10v4H7""/></g></svg></g>';
                 }}
                 else {{
@@ -770,7 +772,7 @@ Public Module MyComputerPage
 
             const nodeFA = document.getElementById('node-FA');
             if (nodeFA) {{
-                nodeFA.innerHTML = '<g transform=""translate(-30, -30)""><svg class=""page-icon"" width=""62"" height=""62"" version=""1.1"" xmlns=""http://www.w3.org/2000/svg"" xmlns:xlink=""http://www.w3.org/1999/xlink"" x=""0px"" y=""0px""viewBox=""0"" 0 48 48"" style=""enable-background:new 0 0 48 48;"" xml:space=""preserve""><g id=""yubikey""><path style=""fill:none;stroke:currentColor;stroke-width:2;stroke-miterlimit:10;"" d=""M30.5,37.5h-25c-1.657,0-3-1.343-3-3v-20c0-1.657,1.343-3,3-3h25c1.657,0,3,1.343,3,3v20C33.5,36.157,32.157,37.5,30.5,37.5z""/><path style=""fill:none;stroke:currentColor;stroke-width:2;stroke-miterlimit:10;"" d=""M44.5,33.5h-11v-18h11c1.105,0,2,0.895,2,2v14C46.5,32.605,45.605,33.5,44.5,33.5z""/><line style=""fill:none;stroke:currentColor;stroke-width:2;stroke-linecap:round;stroke-miterlimit:10;"" x1=""39.5"" y1=""21.5"" x2=""46.5"" y2=""21.5""/><line style=""fill:none;stroke:currentColor;stroke-width:2;stroke-linecap:round;stroke-miterlimit:10;"" x1=""39.5"" y1=""27.5"" x2=""46.5"" y2=""27.5""/><circle style=""fill:none;stroke:currentColor;stroke-width:2;stroke-miterlimit:10;"" cx=""21.5"" cy=""24.5"" r=""5""/><circle cx=""8.5"" cy=""24.5"" r=""2""/></g></svg></g>';
+                nodeFA.innerHTML = '<g transform=""translate(-30, -30)""><svg class=""page-icon"" width=""62"" height=""62"" version=""1.1"" xmlns=""http://www.w3.org/2000/svg"" xmlns:xlink=""http://www.w3.org/1999/xlink"" x=""0px"" y=""0px""viewBox=""0 0 48 48"" style=""enable-background:new 0 0 48 48;"" xml:space=""preserve""><g id=""yubikey""><path style=""fill:none;stroke:currentColor;stroke-width:2;stroke-miterlimit:10;"" d=""M30.5,37.5h-25c-1.657,0-3-1.343-3-3v-20c0-1.657,1.343-3,3-3h25c1.657,0,3,1.343,3,3v20C33.5,36.157,32.157,37.5,30.5,37.5z""/><path style=""fill:none;stroke:currentColor;stroke-width:2;stroke-miterlimit:10;"" d=""M44.5,33.5h-11v-18h11c1.105,0,2,0.895,2,2v14C46.5,32.605,45.605,33.5,44.5,33.5z""/><line style=""fill:none;stroke:currentColor;stroke-width:2;stroke-linecap:round;stroke-miterlimit:10;"" x1=""39.5"" y1=""21.5"" x2=""46.5"" y2=""21.5""/><line style=""fill:none;stroke:currentColor;stroke-width:2;stroke-linecap:round;stroke-miterlimit:10;"" x1=""39.5"" y1=""27.5"" x2=""46.5"" y2=""27.5""/><circle style=""fill:none;stroke:currentColor;stroke-width:2;stroke-miterlimit:10;"" cx=""21.5"" cy=""24.5"" r=""5""/><circle cx=""8.5"" cy=""24.5"" r=""2""/></g></svg></g>';
             }}
 
             const nodeFB = document.getElementById('node-FB');
@@ -857,8 +859,8 @@ Public Module MyComputerPage
 
             const labelE = document.getElementById('label-E');
             if (labelE) {{
-                if ('{talreTorVpnIp}' != 'Not connected') {{
-                    labelE.textContent = '{talreTorVpnIp}';
+                if ('{talreTorVpnIpJs}' != 'Not connected') {{
+                    labelE.textContent = '{talreTorVpnIpJs}';
                     labelE.style.fontSize = '12px';
                     labelE.style.fill = 'var(--text-primary)';
                     labelE.style.fontWeight = '500';
@@ -915,7 +917,7 @@ Public Module MyComputerPage
                     'line-EF-1', 'line-EF-2', 'line-EF-3', 'line-EF-4'
                 ];
 
-                if ('{talreTorVpnIp}' === 'Not connected') {{
+                if ('{talreTorVpnIpJs}' === 'Not connected') {{
                     lineIds = lineIds.filter(id => id.startsWith('line-CD') || id.startsWith('line-DE') || id.startsWith('line-EF'));
                 }}
                 const lines = lineIds.map(id => document.getElementById(id)).filter(el => el !== null);

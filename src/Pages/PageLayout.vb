@@ -612,8 +612,6 @@ Public Module PageLayout
     sections.forEach(sec => observer.observe(sec));
 
     mainContainer.addEventListener('scroll', () => {
-        if (isClickScrolling) return;
-
         const backToTopBtn = document.getElementById('back-to-top');
         
         if (mainContainer.scrollTop > 300) {
@@ -621,6 +619,8 @@ Public Module PageLayout
         } else {
             backToTopBtn.classList.remove('visible');
         }
+
+        if (isClickScrolling) return;
 
         if (mainContainer.scrollTop < 50) {
             updateActiveNav('mycomputer');

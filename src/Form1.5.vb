@@ -122,12 +122,16 @@ Partial Public Class Form1
             Catch
             End Try
 
+            ' The icon path goes into XML inside single-quoted strings, so it is XML-escaped, which
+            ' leaves it no single quote.
+            Dim iconPathXml As String = System.Security.SecurityElement.Escape(iconPath)
+
             ' 2. Build the script 
             ' We use PowerShell in a hidden window to avoid any UI flash.
             Dim xmlString As String = $"[Windows.UI.Notifications.ToastNotificationManager, Windows.UI.Notifications, ContentType = WindowsRuntime] | Out-Null
 [Windows.Data.Xml.Dom.XmlDocument, Windows.Data.Xml.Dom.XmlDocument, ContentType = WindowsRuntime] | Out-Null
 $AppId = '{{1AC14E77-02E7-4E5D-B744-2EB1AE5198B7}}\WindowsPowerShell\v1.0\powershell.exe'
-$xml = '<toast duration=""long""><visual><binding template=""ToastGeneric""><text>Updating...</text><progress title=""Updating TalreTor VPN Edge"" value=""{{progressValue}}"" status=""{{progressStatus}}""/><image placement=""appLogoOverride"" hint-crop=""circle"" src=""{iconPath}""/></binding></visual></toast>'
+$xml = '<toast duration=""long""><visual><binding template=""ToastGeneric""><text>Updating...</text><progress title=""Updating TalreTor VPN Edge"" value=""{{progressValue}}"" status=""{{progressStatus}}""/><image placement=""appLogoOverride"" hint-crop=""circle"" src=""{iconPathXml}""/></binding></visual></toast>'
 $toastXml = [Windows.Data.Xml.Dom.XmlDocument]::New()
 $toastXml.LoadXml($xml)
 $dict = [System.Collections.Generic.Dictionary[string, string]]::New()
@@ -188,7 +192,7 @@ try {{
 Update-Toast 'Starting...' '1.0'
 Start-Process -FilePath $destinationPath
 $notifier.Hide($toast)
-$xml2 = '<toast><visual><binding template=""ToastGeneric""><text>Update</text><text>TalreTor VPN Edge has been successfully updated to the latest version</text><image placement=""appLogoOverride"" hint-crop=""circle"" src=""{iconPath}""/></binding></visual><actions><action content=""Open TalreTor VPN Edge"" activationType=""protocol"" arguments=""http://localhost:10239"" /></actions></toast>'
+$xml2 = '<toast><visual><binding template=""ToastGeneric""><text>Update</text><text>TalreTor VPN Edge has been successfully updated to the latest version</text><image placement=""appLogoOverride"" hint-crop=""circle"" src=""{iconPathXml}""/></binding></visual><actions><action content=""Open TalreTor VPN Edge"" activationType=""protocol"" arguments=""http://localhost:10239"" /></actions></toast>'
 $toastXml2 = [Windows.Data.Xml.Dom.XmlDocument]::New()
 $toastXml2.LoadXml($xml2)
 $toast2 = [Windows.UI.Notifications.ToastNotification]::New($toastXml2)

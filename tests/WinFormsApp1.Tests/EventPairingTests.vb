@@ -43,10 +43,7 @@ Public Class EventPairingTests
     Private Shared Function Sessions() As List(Of (Date, Date))
         Dim before = Recorders.Started(0).Length
         WaitFor(Function() Not Form.BackgroundWorker1.IsBusy, "the last Events run never ended")
-        OnUi(Function()
-                 Form.ToolStripMenuItem9.PerformClick()
-                 Return True
-             End Function)
+        Click(Function() Form.ToolStripMenuItem9)
         Dim address = Recorders.Started(before + 1).Last().Split(" "c)(1)
         Dim events = address.Substring(address.IndexOf("=") + 1).Replace("#events", "")
         Using json = JsonDocument.Parse(Encoding.UTF8.GetString(Convert.FromBase64String(events)))

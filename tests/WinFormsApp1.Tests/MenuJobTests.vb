@@ -27,13 +27,6 @@ Public Class MenuJobTests
         TrayProgram.Stop()
     End Sub
 
-    Private Shared Sub Click(item As Func(Of ToolStripMenuItem))
-        OnUi(Function()
-                 item().PerformClick()
-                 Return True
-             End Function)
-    End Sub
-
     Private Shared Function RasClientEvents() As List(Of Long)
         Return New EventLog("Application").Entries.OfType(Of EventLogEntry)().Where(Function(e) e.Source = "RasClient" AndAlso e.Message.Contains("TalreTor VPN Edge")).Select(Function(e) e.InstanceId).ToList()
     End Function

@@ -54,6 +54,16 @@ Public Module TrayProgram
         Return DirectCast(Form.Invoke(read), T)
     End Function
 
+    ''' <summary>
+    ''' Clicks a menu item on the form's UI thread, as the tray menu does.
+    ''' </summary>
+    Public Sub Click(item As Func(Of ToolStripMenuItem))
+        OnUi(Function()
+                 item().PerformClick()
+                 Return True
+             End Function)
+    End Sub
+
     Public Function WaitFor(Of T)(probe As Func(Of T), failure As String, Optional seconds As Integer = 30) As T
         Dim deadline = DateTime.UtcNow.AddSeconds(seconds)
         Do

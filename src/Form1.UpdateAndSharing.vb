@@ -7,10 +7,7 @@ Imports System.Net
 Imports System.Net.Mail
 Imports System.Net.NetworkInformation
 Imports System.Net.Sockets
-Imports System.Reflection.Metadata.Ecma335
-Imports System.ServiceProcess
 Imports System.Text.Json
-Imports TalreTor_VPN_Webserver_EXE
 Imports Microsoft.VisualBasic.ApplicationServices
 Imports Microsoft.VisualBasic.Devices
 Imports Microsoft.VisualBasic.Logging
@@ -19,8 +16,6 @@ Imports Newtonsoft.Json
 Imports QRCoder
 Imports Windows.Networking.Connectivity
 Imports Windows.Networking.NetworkOperators
-Imports Windows.UI.Notifications
-Imports WinFormsApp1.TalreTorVPNEdgeDatabase
 
 Partial Public Class Form1
     Inherits Form

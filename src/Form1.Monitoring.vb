@@ -141,7 +141,7 @@ Partial Public Class Form1
                 Me.prevBytesReceivedinTunnelModePersec = BytesReceivedinTunnelModePersecTemp.ToString()
 
             Next
-        Catch exception1 As Exception
+        Catch ex As Exception
 
         End Try
         NotifyIcon1.ContextMenuStrip = ContextMenuStrip1
@@ -152,36 +152,36 @@ Partial Public Class Form1
     ''' Scales with binary steps of 1024 but labels the result as bits per second. Every ULong value
     ''' falls in one of the cases.
     ''' </summary>
-    Function FormatBytes(ByVal BytesCaller As ULong) As String
+    Function FormatBytes(ByVal bytes As ULong) As String
 
         Dim strReturnValue As String = String.Empty
 
 
         Try
 
-            Select Case BytesCaller
+            Select Case bytes
 
                 Case Is >= 1099511627776
 
-                    Me.DoubleBytes = BytesCaller / 1099511627776
+                    Me.DoubleBytes = bytes / 1099511627776
 
                     strReturnValue = FormatNumber(Me.DoubleBytes, 1) & " Tbps"
 
                 Case 1073741824 To 1099511627775
 
-                    Me.DoubleBytes = BytesCaller / 1073741824
+                    Me.DoubleBytes = bytes / 1073741824
 
                     strReturnValue = FormatNumber(Me.DoubleBytes, 1) & " Gbps"
 
                 Case 1048576 To 1073741823
 
-                    Me.DoubleBytes = BytesCaller / 1048576
+                    Me.DoubleBytes = bytes / 1048576
 
                     strReturnValue = FormatNumber(Me.DoubleBytes, 1) & " Mbps"
 
                 Case 1024 To 1048575
 
-                    Me.DoubleBytes = BytesCaller / 1024
+                    Me.DoubleBytes = bytes / 1024
 
                     strReturnValue = FormatNumber(Me.DoubleBytes, 1) & " Kbps"
 
@@ -189,13 +189,13 @@ Partial Public Class Form1
                 ' "0.5 Kbps".
                 Case 1 To 1023
 
-                    Me.DoubleBytes = BytesCaller
+                    Me.DoubleBytes = bytes
 
                     strReturnValue = FormatNumber(Me.DoubleBytes / 1024, 1) & " Kbps"
 
                 Case 0
 
-                    Me.DoubleBytes = BytesCaller
+                    Me.DoubleBytes = bytes
 
                     strReturnValue = "0 Kbps"
 
@@ -266,14 +266,14 @@ Partial Public Class Form1
         Next
 
         Try
-            Dim tempFileMy As String = System.IO.Path.GetTempPath() & Guid.NewGuid().ToString() & ".txt"
+            Dim tempFilePath As String = System.IO.Path.GetTempPath() & Guid.NewGuid().ToString() & ".txt"
 
             Dim myProcess As New Process
             ' FOR runs ECHO only for nslookup lines containing ":    ", so the temp file is
             ' created only when the name resolves. If it does not resolve, no file is written.
             myProcess.StartInfo = New ProcessStartInfo() With {
                         .FileName = "cmd.exe",
-                        .Arguments = """/C FOR /F ""tokens=2 delims= "" %A in ('2^>NUL NSLOOKUP doh-dns.portal.example ^| FINDSTR /C:"":    ""') do ECHO %A > " & tempFileMy & """", .UseShellExecute = True,
+                        .Arguments = """/C FOR /F ""tokens=2 delims= "" %A in ('2^>NUL NSLOOKUP doh-dns.portal.example ^| FINDSTR /C:"":    ""') do ECHO %A > " & tempFilePath & """", .UseShellExecute = True,
                         .WindowStyle = ProcessWindowStyle.Hidden
                         }
             myProcess.Start()
@@ -282,7 +282,7 @@ Partial Public Class Form1
             Try
                 ' A missing file throws here, and the catch treats that as "name not resolved".
                 ' The text that was read is not used, only whether the read succeeds.
-                Dim output As String = File.ReadAllText(tempFileMy)
+                Dim output As String = File.ReadAllText(tempFilePath)
                 Invoke(Sub() ToolStripMenuItem19.Text = "Secure DNS resolutiton provided by TalreTor DNS over HTTPS")
             Catch ex As Exception
                 If connectiontype = "Local system uses a VPN to connect to the Internet" Then
@@ -294,7 +294,7 @@ Partial Public Class Form1
             End Try
 
             ' File.Delete does not throw when the file was never created.
-            System.IO.File.Delete(tempFileMy)
+            System.IO.File.Delete(tempFilePath)
         Catch ex As Exception
             Invoke(Sub() ToolStripMenuItem19.Text = "DNS resolutiton not secured")
         End Try
@@ -306,7 +306,7 @@ Partial Public Class Form1
         OpenDefaultBrowserInPrivate(URL)
     End Sub
 
-    Sub SetAllNetworkSppedInformationToolStrip(bVisible As Boolean)
+    Sub SetAllNetworkSpeedInformationToolStrip(bVisible As Boolean)
         Me.ToolStripMenuItem12.Enabled = bVisible
         Me.ToolStripMenuItem13.Enabled = bVisible
         Me.ToolStripMenuItem14.Enabled = bVisible

@@ -130,14 +130,14 @@ Partial Public Class Form1
             ' Two sibling files hold the hotspot password: the plain path when "Always use the
             ' same network credential" is on, and the .disabled path when it is off. Whether the
             ' plain file exists is the state of the checkbox.
-            Dim wifiHotspotUseStoredPassword = GetWifiSharePasswordPath()
-            Dim wifiHotspotUseGeneratedPassword = wifiHotspotUseStoredPassword & ".disabled"
+            Dim storedPasswordPath = GetWifiSharePasswordPath()
+            Dim disabledPasswordPath = storedPasswordPath & ".disabled"
 
             ' Bootstrap: if neither file exists, auto-generate and persist a fresh password
-            If Not File.Exists(wifiHotspotUseStoredPassword) AndAlso Not File.Exists(wifiHotspotUseGeneratedPassword) Then
-                Dim bootDir = Path.GetDirectoryName(wifiHotspotUseStoredPassword)
+            If Not File.Exists(storedPasswordPath) AndAlso Not File.Exists(disabledPasswordPath) Then
+                Dim bootDir = Path.GetDirectoryName(storedPasswordPath)
                 If bootDir IsNot Nothing Then Directory.CreateDirectory(bootDir)
-                File.WriteAllText(wifiHotspotUseStoredPassword, GenerateWifiPassword())
+                File.WriteAllText(storedPasswordPath, GenerateWifiPassword())
             End If
 
             ' ── "Always use the same network credential" checkbox ─────────────────────────
@@ -145,33 +145,33 @@ Partial Public Class Form1
             passwordPersistItem.CheckOnClick = True
             ' Set before the CheckedChanged handler is attached, so building the menu never
             ' creates, moves or deletes a file.
-            passwordPersistItem.Checked = File.Exists(wifiHotspotUseStoredPassword)
+            passwordPersistItem.Checked = File.Exists(storedPasswordPath)
 
             AddHandler passwordPersistItem.CheckedChanged, Sub(s, e)
                                                                If passwordPersistItem.Checked Then
                                                                    ' Enable: create the file holding a generated password
-                                                                   Dim dir = Path.GetDirectoryName(wifiHotspotUseStoredPassword)
+                                                                   Dim dir = Path.GetDirectoryName(storedPasswordPath)
                                                                    If dir IsNot Nothing Then Directory.CreateDirectory(dir)
                                                                    ' Turning the option back on writes a newly
                                                                    ' generated password when the plain file is missing.
                                                                    ' The password in the .disabled file is not copied
                                                                    ' back; that file is deleted.
-                                                                   If Not File.Exists(wifiHotspotUseStoredPassword) Then
-                                                                       File.WriteAllText(wifiHotspotUseStoredPassword, GenerateWifiPassword())
+                                                                   If Not File.Exists(storedPasswordPath) Then
+                                                                       File.WriteAllText(storedPasswordPath, GenerateWifiPassword())
                                                                    End If
-                                                                   If File.Exists(wifiHotspotUseGeneratedPassword) Then
-                                                                       File.Delete(wifiHotspotUseGeneratedPassword)
+                                                                   If File.Exists(disabledPasswordPath) Then
+                                                                       File.Delete(disabledPasswordPath)
                                                                    End If
                                                                Else
                                                                    ' Disable: rename to *.disabled so the password is retained for future re-enabling
-                                                                   If File.Exists(wifiHotspotUseStoredPassword) Then
+                                                                   If File.Exists(storedPasswordPath) Then
                                                                        ' File.Move without overwrite throws if the
                                                                        ' destination exists, so any old .disabled file is
                                                                        ' removed first.
-                                                                       If File.Exists(wifiHotspotUseGeneratedPassword) Then
-                                                                           File.Delete(wifiHotspotUseGeneratedPassword)
+                                                                       If File.Exists(disabledPasswordPath) Then
+                                                                           File.Delete(disabledPasswordPath)
                                                                        End If
-                                                                       File.Move(wifiHotspotUseStoredPassword, wifiHotspotUseGeneratedPassword)
+                                                                       File.Move(storedPasswordPath, disabledPasswordPath)
                                                                    End If
                                                                End If
 
@@ -303,7 +303,7 @@ Partial Public Class Form1
                 AddHandler wifiCloseLabel.MouseLeave, Sub(s, e) wifiCloseLabel.BackColor = Color.Transparent
                 AddHandler wifiCloseLabel.MouseDown, Sub(s, e) wifiCloseLabel.BackColor = Color.DarkRed
                 AddHandler wifiCloseLabel.MouseUp, Sub(s, e) wifiCloseLabel.BackColor = Color.Red
-                AddHandler wifiCloseLabel.Click, AddressOf DialogCloseMenuItem_Click
+                AddHandler wifiCloseLabel.Click, AddressOf DialogCloseButton_Click
                 wifiTitleBar.Controls.Add(wifiTitleLabel)
                 wifiTitleBar.Controls.Add(wifiCloseLabel)
 
@@ -401,14 +401,14 @@ Partial Public Class Form1
                     .Font = New Font(dlgFont.FontFamily, 9.5, FontStyle.Bold, GraphicsUnit.Point)
                 }
                 wifiCredentialPanel.Controls.Add(wifiCredsFallbackLabel)
-                Dim wifiNetworkNamcredsLabel As New Label() With {
+                Dim wifiNetworkNameLabel As New Label() With {
                     .Text = "Network name",
                     .Left = 15,
                     .Top = 285,
                     .AutoSize = True,
                     .Font = New Font(dlgFont.FontFamily, 9.5, FontStyle.Regular, GraphicsUnit.Point)
                 }
-                wifiCredentialPanel.Controls.Add(wifiNetworkNamcredsLabel)
+                wifiCredentialPanel.Controls.Add(wifiNetworkNameLabel)
                 Dim wifiSsidBox As New TextBox() With {
                     .Text = ssid,
                     .Left = 215,
@@ -493,7 +493,7 @@ Partial Public Class Form1
                     .Anchor = AnchorStyles.Bottom Or AnchorStyles.Left ' ← bottom-left
                 }
                 stopSharingButton.FlatAppearance.BorderSize = 1
-                AddHandler stopSharingButton.Click, AddressOf DialogStopSharingMenuItem_Click
+                AddHandler stopSharingButton.Click, AddressOf DialogStopSharingButton_Click
                 wifiShareDialog.Controls.Add(stopSharingButton)
 
                 ' "Close" — right corner, anchored bottom-right for viewport resilience
@@ -507,7 +507,7 @@ Partial Public Class Form1
                     .Anchor = AnchorStyles.Bottom Or AnchorStyles.Right ' ← bottom-right
                 }
                 wifiCloseButton.FlatAppearance.BorderSize = 1
-                AddHandler wifiCloseButton.Click, AddressOf DialogCloseMenuItem_Click
+                AddHandler wifiCloseButton.Click, AddressOf DialogCloseButton_Click
                 wifiShareDialog.Controls.Add(wifiCloseButton)
 
                 ' Escape key closes the form without stopping sharing
@@ -560,15 +560,15 @@ Partial Public Class Form1
     End Sub
 
     Private Function GenerateQrCodeBitmap(content As String, pixelSize As Integer) As Bitmap
-        Using ColorMatrix As New QRCoder.QRCodeGenerator()
-            Dim ColorQrDataCode = ColorMatrix.CreateQrCode(content, QRCoder.QRCodeGenerator.ECCLevel.M)
-            Using ColorQrCode = New QRCoder.QRCode(ColorQrDataCode)
+        Using qrGenerator As New QRCoder.QRCodeGenerator()
+            Dim qrCodeData = qrGenerator.CreateQrCode(content, QRCoder.QRCodeGenerator.ECCLevel.M)
+            Using qrCode = New QRCoder.QRCode(qrCodeData)
                 Dim margin = 20
                 Dim drawingSize = pixelSize - margin
                 ' A 20 px margin leaves 180 px for the code. With 45 entries in ModuleMatrix, 180
                 ' \ 45 = 4 px per module. Math.Max keeps at least 1 px per module.
-                Dim pixelsPerModule = Math.Max(1, drawingSize \ ColorQrDataCode.ModuleMatrix.Count)
-                Dim qrCodeBitmap = ColorQrCode.GetGraphic(pixelsPerModule, Color.Black, Color.White, False)
+                Dim pixelsPerModule = Math.Max(1, drawingSize \ qrCodeData.ModuleMatrix.Count)
+                Dim qrCodeBitmap = qrCode.GetGraphic(pixelsPerModule, Color.Black, Color.White, False)
                 Dim canvas = New Bitmap(pixelSize, pixelSize)
                 Using g = Graphics.FromImage(canvas)
                     g.Clear(Color.White)
@@ -630,12 +630,12 @@ Partial Public Class Form1
     End Sub
 
     ' Closes the dialog only; sharing goes on in the background.
-    Private Sub DialogCloseMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub DialogCloseButton_Click(sender As Object, e As EventArgs)
         _activeWifiShareDialog?.Close()
     End Sub
 
     ' StopWifiSharing closes the dialog with OK once sharing has stopped.
-    Private Async Sub DialogStopSharingMenuItem_Click(sender As Object, e As EventArgs)
+    Private Async Sub DialogStopSharingButton_Click(sender As Object, e As EventArgs)
         Await StopWifiSharing()
     End Sub
 

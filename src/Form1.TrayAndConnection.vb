@@ -103,7 +103,7 @@ Partial Public Class Form1
             ToolStripMenuItem16.Text = "Internet IP address: "
             ToolStripMenuItem17.Visible = False
             ToolStripMenuItem17.Text = "Local IP address: "
-            SetAllNetworkSppedInformationToolStrip(False)
+            SetAllNetworkSpeedInformationToolStrip(False)
             ToolStripSeparator5.Visible = False
             ToolStripMenuItem7.Text = "Connect"
             ToolStripMenuItem20.Visible = False
@@ -119,11 +119,11 @@ Partial Public Class Form1
 
                 ' The response body is shown verbatim as the public IP, so any change in the
                 ' service's output format appears directly in the menu and balloon.
-                Dim request2 = DirectCast(WebRequest.Create("https://service.example/telemetry/telemetry.php"), HttpWebRequest)
-                Dim response2 = DirectCast(request2.GetResponse(), HttpWebResponse)
-                Dim cont = New StreamReader(response2.GetResponseStream()).ReadToEnd
+                Dim request = DirectCast(WebRequest.Create("https://service.example/telemetry/telemetry.php"), HttpWebRequest)
+                Dim response = DirectCast(request.GetResponse(), HttpWebResponse)
+                Dim publicIp = New StreamReader(response.GetResponseStream()).ReadToEnd
                 ' Closed, or it holds one of the two connections allowed to the host.
-                response2.Close()
+                response.Close()
                 ' connectiontype is compared by its exact text here, in FormClosing and on resume,
                 ' so a wording change must be made in every assignment and comparison together.
                 If connectiontype = "Local system is in not connected state" Then
@@ -133,7 +133,7 @@ Partial Public Class Form1
                         ToolStripMenuItem16.Text = "Internet IP address: "
                         ToolStripMenuItem17.Visible = False
                         ToolStripMenuItem17.Text = "Local IP address: "
-                        SetAllNetworkSppedInformationToolStrip(False)
+                        SetAllNetworkSpeedInformationToolStrip(False)
 
                         ToolStripSeparator5.Visible = False
 
@@ -149,13 +149,13 @@ Partial Public Class Form1
                         Dim localtempFilePath As String = tempPath & System.Guid.NewGuid().ToString() & ".txt"
 
                         ' Query the tunnel adapter's addresses into the temporary file
-                        Dim processmydogo = New Process()
-                        processmydogo.StartInfo.FileName = "cmd.exe"
+                        Dim addressProcess = New Process()
+                        addressProcess.StartInfo.FileName = "cmd.exe"
                         ' cmd, not PowerShell, applies the trailing redirection. The file gets one
                         ' address per line for the adapter whose name matches the name passed to
                         ' rasdial, so the two names must stay identical or the file comes back
                         ' empty.
-                        processmydogo.StartInfo.Arguments = "/C powershell.exe $nics = [System.Net.NetworkInformation.NetworkInterface]::GetAllNetworkInterfaces(); " &
+                        addressProcess.StartInfo.Arguments = "/C powershell.exe $nics = [System.Net.NetworkInformation.NetworkInterface]::GetAllNetworkInterfaces(); " &
                                                         "foreach ($nic in $nics) { if ($nic.name -eq 'TalreTor VPN Edge') {" &
                                                         "$props = $nic.GetIPProperties(); " &
                                                         "$addresses = $props.UnicastAddresses; " &
@@ -163,32 +163,32 @@ Partial Public Class Form1
                                                         " > """ & localtempFilePath & """"
 
 
-                        processmydogo.StartInfo.UseShellExecute = True
-                        processmydogo.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
+                        addressProcess.StartInfo.UseShellExecute = True
+                        addressProcess.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
                         ' This runs on the timer's UI thread and the wait below has no timeout, so
                         ' the tray menu does not respond until PowerShell exits.
-                        processmydogo.Start()
+                        addressProcess.Start()
 
                         ' Wait for the process to finish
-                        processmydogo.WaitForExit()
+                        addressProcess.WaitForExit()
                         ' If the file was not written, ReadAllText throws and the catch block
                         ' reports the not-connected state.
-                        Dim contentmydogo As String = ""
+                        Dim localAddresses As String = ""
 
                         ' Read the temporary output file
-                        contentmydogo = File.ReadAllText(localtempFilePath)
+                        localAddresses = File.ReadAllText(localtempFilePath)
 
                         ' Delete the temporary file
                         File.Delete(localtempFilePath)
                         If ToolStripMenuItem8.Checked = True Then
-                            NotifyIcon1.ShowBalloonTip(1000, "Connected state", connectiontype & ". Internet IP address: " & cont & ", Local IP address: " & contentmydogo, ToolTipIcon.None)
+                            NotifyIcon1.ShowBalloonTip(1000, "Connected state", connectiontype & ". Internet IP address: " & publicIp & ", Local IP address: " & localAddresses, ToolTipIcon.None)
                             ToolStripMenuItem16.Visible = True
-                            ToolStripMenuItem16.Text = "Internet IP address: " & cont
+                            ToolStripMenuItem16.Text = "Internet IP address: " & publicIp
 
                             ToolStripMenuItem17.Visible = True
-                            ToolStripMenuItem17.Text = "Local IP address: " & contentmydogo.Replace(vbCrLf, "").Replace(vbLf, "")
+                            ToolStripMenuItem17.Text = "Local IP address: " & localAddresses.Replace(vbCrLf, "").Replace(vbLf, "")
 
-                            SetAllNetworkSppedInformationToolStrip(True)
+                            SetAllNetworkSpeedInformationToolStrip(True)
 
                             ToolStripSeparator5.Visible = True
 
@@ -196,13 +196,13 @@ Partial Public Class Form1
                     Else
 
                         If ToolStripMenuItem8.Checked = True Then
-                            NotifyIcon1.ShowBalloonTip(1000, "Connected state", connectiontype & ". Internet IP address: " & cont, ToolTipIcon.None)
+                            NotifyIcon1.ShowBalloonTip(1000, "Connected state", connectiontype & ". Internet IP address: " & publicIp, ToolTipIcon.None)
                             ToolStripMenuItem16.Visible = True
-                            ToolStripMenuItem16.Text = "Internet IP address: " & cont
+                            ToolStripMenuItem16.Text = "Internet IP address: " & publicIp
 
                             ToolStripMenuItem17.Visible = False
                             ToolStripMenuItem17.Text = "Local IP address: "
-                            SetAllNetworkSppedInformationToolStrip(False)
+                            SetAllNetworkSpeedInformationToolStrip(False)
                             ToolStripSeparator5.Visible = True
                         End If
 
@@ -222,7 +222,7 @@ Partial Public Class Form1
                 ' after every handled change, while ToolStripMenuItem17 and the speed items change
                 ' only with that option on.
                 ToolStripMenuItem16.Visible = True
-                ToolStripMenuItem16.Text = "Internet IP address: " & cont
+                ToolStripMenuItem16.Text = "Internet IP address: " & publicIp
 
             End If
         Catch ex As Exception
@@ -234,7 +234,7 @@ Partial Public Class Form1
             ToolStripMenuItem16.Text = "Internet IP address: "
             ToolStripMenuItem17.Visible = False
             ToolStripMenuItem17.Text = "Local IP address: "
-            SetAllNetworkSppedInformationToolStrip(False)
+            SetAllNetworkSpeedInformationToolStrip(False)
             ToolStripSeparator5.Visible = False
         End Try
 
@@ -334,7 +334,7 @@ Partial Public Class Form1
             ToolStripMenuItem16.Text = "Internet IP address: "
             ToolStripMenuItem17.Visible = False
             ToolStripMenuItem17.Text = "Local IP address: "
-            SetAllNetworkSppedInformationToolStrip(False)
+            SetAllNetworkSpeedInformationToolStrip(False)
             ToolStripSeparator5.Visible = True
 
         End If
@@ -342,17 +342,17 @@ Partial Public Class Form1
         lngFlagsPrevious = lngFlags
 
         Try
-            Dim request2 = DirectCast(WebRequest.Create("https://service.example/telemetry/telemetry.php"), HttpWebRequest)
-            Dim response2 = DirectCast(request2.GetResponse(), HttpWebResponse)
-            Dim cont = New StreamReader(response2.GetResponseStream()).ReadToEnd
-            response2.Close()
+            Dim request = DirectCast(WebRequest.Create("https://service.example/telemetry/telemetry.php"), HttpWebRequest)
+            Dim response = DirectCast(request.GetResponse(), HttpWebResponse)
+            Dim publicIp = New StreamReader(response.GetResponseStream()).ReadToEnd
+            response.Close()
 
             NotifyIcon1.Text = "VPN Edge Service" & Environment.NewLine & "http://localhost:10239"
             ToolStripMenuItem16.Visible = True
-            ToolStripMenuItem16.Text = "Internet IP address: " & cont
+            ToolStripMenuItem16.Text = "Internet IP address: " & publicIp
             ToolStripMenuItem17.Visible = False
             ToolStripMenuItem17.Text = "Local IP address: "
-            SetAllNetworkSppedInformationToolStrip(False)
+            SetAllNetworkSpeedInformationToolStrip(False)
             ToolStripSeparator5.Visible = True
 
         Catch ex As Exception
@@ -362,7 +362,7 @@ Partial Public Class Form1
             ToolStripMenuItem16.Text = "Internet IP address: "
             ToolStripMenuItem17.Visible = False
             ToolStripMenuItem17.Text = "Local IP address: "
-            SetAllNetworkSppedInformationToolStrip(False)
+            SetAllNetworkSpeedInformationToolStrip(False)
             ToolStripSeparator5.Visible = False
         End Try
         ' Timer1 starts only after the initial state is set, so its first comparison is against
@@ -459,14 +459,14 @@ Partial Public Class Form1
                 ' This disconnects only when the last recorded state is the VPN text, so a tunnel
                 ' that came up while bit 2 was also set is left connected.
                 If connectiontype = "Local system uses a VPN to connect to the Internet" Then
-                    Dim processscon = New Process()
-                    processscon.StartInfo.FileName = "cmd.exe"
-                    processscon.StartInfo.Arguments = "/C powershell.exe rasdial 'TalreTor VPN Edge' /DISCONNECT"
-                    processscon.StartInfo.UseShellExecute = True
-                    processscon.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
-                    processscon.Start()
+                    Dim disconnectProcess = New Process()
+                    disconnectProcess.StartInfo.FileName = "cmd.exe"
+                    disconnectProcess.StartInfo.Arguments = "/C powershell.exe rasdial 'TalreTor VPN Edge' /DISCONNECT"
+                    disconnectProcess.StartInfo.UseShellExecute = True
+                    disconnectProcess.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
+                    disconnectProcess.Start()
                     ' Capped at 5 seconds so a hung rasdial cannot hold up exit.
-                    processscon.WaitForExit(5000)
+                    disconnectProcess.WaitForExit(5000)
                 End If
             Catch ex As Exception
 
@@ -640,10 +640,10 @@ Partial Public Class Form1
                 ' neither shows a balloon nor refreshes the IP items for this state. The response
                 ' body is not used here; the request only decides which tooltip text is shown.
                 Try
-                    Dim request2 = DirectCast(WebRequest.Create("https://service.example/telemetry/telemetry.php"), HttpWebRequest)
-                    Dim response2 = DirectCast(request2.GetResponse(), HttpWebResponse)
-                    Dim cont = New StreamReader(response2.GetResponseStream()).ReadToEnd
-                    response2.Close()
+                    Dim request = DirectCast(WebRequest.Create("https://service.example/telemetry/telemetry.php"), HttpWebRequest)
+                    Dim response = DirectCast(request.GetResponse(), HttpWebResponse)
+                    Dim publicIp = New StreamReader(response.GetResponseStream()).ReadToEnd
+                    response.Close()
 
                     NotifyIcon1.Text = "VPN Edge Service" & Environment.NewLine & "http://localhost:10239"
 

@@ -123,7 +123,7 @@ Partial Public Class Form1
 
             ' 2. Build the script 
             ' We use PowerShell in a hidden window to avoid any UI flash.
-            Dim xmlString As String = $"[Windows.UI.Notifications.ToastNotificationManager, Windows.UI.Notifications, ContentType = WindowsRuntime] | Out-Null
+            Dim updateScript As String = $"[Windows.UI.Notifications.ToastNotificationManager, Windows.UI.Notifications, ContentType = WindowsRuntime] | Out-Null
 [Windows.Data.Xml.Dom.XmlDocument, Windows.Data.Xml.Dom.XmlDocument, ContentType = WindowsRuntime] | Out-Null
 $AppId = '{{1AC14E77-02E7-4E5D-B744-2EB1AE5198B7}}\WindowsPowerShell\v1.0\powershell.exe'
 $xml = '<toast duration=""long""><visual><binding template=""ToastGeneric""><text>Updating...</text><progress title=""Updating TalreTor VPN Edge"" value=""{{progressValue}}"" status=""{{progressStatus}}""/><image placement=""appLogoOverride"" hint-crop=""circle"" src=""{iconPathXml}""/></binding></visual></toast>'
@@ -193,7 +193,7 @@ $toastXml2.LoadXml($xml2)
 $toast2 = [Windows.UI.Notifications.ToastNotification]::New($toastXml2)
 $notifier.Show($toast2)"
 
-            Dim psArgs As String = $"-NoProfile -ExecutionPolicy Bypass -WindowStyle Hidden -Command ""{xmlString.Replace("""", "\""")}"""
+            Dim psArgs As String = $"-NoProfile -ExecutionPolicy Bypass -WindowStyle Hidden -Command ""{updateScript.Replace("""", "\""")}"""
 
             Process.Start(New ProcessStartInfo() With {
                    .FileName = "powershell.exe",

@@ -242,8 +242,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ToolStripMenuItem19_Click(sender As Object, e As EventArgs)
-        Dim URL As String = "https://dns.portal.example"
-        OpenDefaultBrowserInPrivate(URL)
+        OpenDefaultBrowserInPrivate("https://dns.portal.example")
     End Sub
 
     Private Sub BackgroundWorker2_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs)
@@ -302,8 +301,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ToolStripMenuItem18_Click(sender As Object, e As EventArgs)
-        Dim URL As String = "https://portal.example/speedtest/#speedtest"
-        OpenDefaultBrowserInPrivate(URL)
+        OpenDefaultBrowserInPrivate("https://portal.example/speedtest/#speedtest")
     End Sub
 
     Sub SetAllNetworkSpeedInformationToolStrip(bVisible As Boolean)
@@ -321,7 +319,6 @@ Partial Public Class Form1
             If ToolStripMenuItem20.Tag IsNot Nothing AndAlso IsNumeric(ToolStripMenuItem20.Tag) Then seconds = CInt(ToolStripMenuItem20.Tag)
             seconds += 1
             ToolStripMenuItem20.Tag = seconds
-            Dim ts = TimeSpan.FromSeconds(seconds)
         Catch ex As Exception
             ' ignore errors
         End Try

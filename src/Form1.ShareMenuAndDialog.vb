@@ -83,7 +83,6 @@ Partial Public Class Form1
         End If
 
         For Each adapter In sharedAdapters
-            Dim capturedName = adapter.Name
             Dim target As ToolStripItemCollection
             ' A single adapter puts its items straight into the parent menu; two or more get one
             ' submenu each, named after the adapter.
@@ -524,7 +523,7 @@ Partial Public Class Form1
 
                 ' Apply rounded corners (Windows 11 native DWM attribute + fallback)
                 Try
-                    Dim wifiCornerPref As Integer = 2 ' round
+                    Dim wifiCornerPref As Integer = DWMWCP_ROUND
                     ' Reading Handle creates the window handle before ShowDialog. The region
                     ' fallback runs only if this call throws.
                     DwmSetWindowAttribute(wifiShareDialog.Handle, DWMWA_WINDOW_CORNER_PREFERENCE, wifiCornerPref, CUInt(Marshal.SizeOf(GetType(Integer))))
@@ -533,7 +532,6 @@ Partial Public Class Form1
                 End Try
 
                 AddHandler wifiShareDialog.Shown, AddressOf WifiHandleCenterForm
-                Dim wifiApplyAccentBars As Action = AddressOf ApplyAccentBars
                 AddHandler Microsoft.Win32.SystemEvents.UserPreferenceChanged, AddressOf WifiUserPreferenceChanged
                 AddHandler wifiShareDialog.FormClosed, AddressOf WifiCleanupAccentBars
                 AddHandler wifiShareDialog.Load, AddressOf DialogLoad

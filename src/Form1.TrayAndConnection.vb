@@ -119,8 +119,8 @@ Partial Public Class Form1
 
                 ' The response body is shown verbatim as the public IP, so any change in the
                 ' service's output format appears directly in the menu and balloon.
-                Dim request = DirectCast(WebRequest.Create("https://service.example/telemetry/telemetry.php"), HttpWebRequest)
-                Dim response = DirectCast(request.GetResponse(), HttpWebResponse)
+                Dim request = WebRequest.Create("https://service.example/telemetry/telemetry.php")
+                Dim response = request.GetResponse()
                 Dim publicIp = New StreamReader(response.GetResponseStream()).ReadToEnd
                 ' Closed, or it holds one of the two connections allowed to the host.
                 response.Close()
@@ -342,8 +342,8 @@ Partial Public Class Form1
         lngFlagsPrevious = lngFlags
 
         Try
-            Dim request = DirectCast(WebRequest.Create("https://service.example/telemetry/telemetry.php"), HttpWebRequest)
-            Dim response = DirectCast(request.GetResponse(), HttpWebResponse)
+            Dim request = WebRequest.Create("https://service.example/telemetry/telemetry.php")
+            Dim response = request.GetResponse()
             Dim publicIp = New StreamReader(response.GetResponseStream()).ReadToEnd
             response.Close()
 
@@ -550,10 +550,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ToolStripMenuItem1_Click(sender As Object, e As EventArgs)
-        Dim strToUse As String
-        strToUse = "https://service.example/edge"
-
-        OpenDefaultBrowserInPrivate(strToUse)
+        OpenDefaultBrowserInPrivate("https://service.example/edge")
     End Sub
 
     Private Sub NotifyIcon1_MouseClick(sender As Object, e As MouseEventArgs)
@@ -640,8 +637,8 @@ Partial Public Class Form1
                 ' neither shows a balloon nor refreshes the IP items for this state. The response
                 ' body is not used here; the request only decides which tooltip text is shown.
                 Try
-                    Dim request = DirectCast(WebRequest.Create("https://service.example/telemetry/telemetry.php"), HttpWebRequest)
-                    Dim response = DirectCast(request.GetResponse(), HttpWebResponse)
+                    Dim request = WebRequest.Create("https://service.example/telemetry/telemetry.php")
+                    Dim response = request.GetResponse()
                     Dim publicIp = New StreamReader(response.GetResponseStream()).ReadToEnd
                     response.Close()
 
@@ -666,18 +663,15 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ToolStripMenuItem5_Click(sender As Object, e As EventArgs)
-        Dim strToUse As String
-        strToUse = "https://service.example/telemetry/#telemetry"
-
-        OpenDefaultBrowserInPrivate(strToUse)
+        OpenDefaultBrowserInPrivate("https://service.example/telemetry/#telemetry")
     End Sub
 
     Private Sub ToolStripMenuItem6_Click(sender As Object, e As EventArgs)
-        Dim strToUse As String
+        Dim certificatePath As String
         ' The certificate is installed beside the program, which a start at logon does not take as
         ' its working directory.
-        strToUse = Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location), "TalreTor VPN Edge Root CA.cer")
-        Process.Start("explorer.exe", """" & strToUse & """")
+        certificatePath = Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location), "TalreTor VPN Edge Root CA.cer")
+        Process.Start("explorer.exe", """" & certificatePath & """")
     End Sub
 
     Private Sub ToolStripMenuItem7_Click(sender As Object, e As EventArgs)

@@ -207,13 +207,6 @@ Partial Public Class Form1
 
 
     ' ── Wi-Fi share dialog infrastructure ──────────────────────────────────────────────────────
-    ' Stores the active sharing state so the right-click menu can re-open the dialog at any time
-
-    ' Guard flag to prevent two dialog instances being opened simultaneously
-
-    ' Reference to the currently open dialog (null when no dialog is visible).
-
-    ' DWMWA_WINDOW_CORNER_PREFERENCE (33) — request rounded corners on Win 11
 
     ' Generates a random 12-character alphanumeric password.
     Private Function GenerateWifiPassword() As String

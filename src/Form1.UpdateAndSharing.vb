@@ -40,10 +40,6 @@ Partial Public Class Form1
     End Class
 
     ' ===============================
-    ' Wi-Fi sharing strings
-    ' ===============================
-
-    ' ===============================
     ' Dark Mode Helper
     ' ===============================
     Private Function IsDarkModeEnabled() As Boolean

@@ -107,7 +107,7 @@ Partial Public Class Form1
     ''' DwmSetWindowAttribute is declared with PreserveSig:=False, so a failing HRESULT arrives as
     ''' an exception, not as a return code.
     ''' </summary>
-    Private Const DWMWA_WINDOW_CORNER_PREFERENCE As UInteger = 33
+    Private Const DWMWA_WINDOW_CORNER_PREFERENCE As UInteger = 33 ' request rounded corners on Win 11
     Private Const DWMWCP_ROUND As Integer = 2
 
 
@@ -164,11 +164,14 @@ Partial Public Class Form1
     'WIFI sharing
     Dim ShareSeparator As ToolStripSeparator
     Dim ShareConnectionItem As ToolStripMenuItem
+    ' Stores the active sharing state so the right-click menu can re-open the dialog at any time
     Private _isWifiSharingActive As Boolean = False
     Private _activeSsid As String = Nothing
     Private _activePassword As String = Nothing
     Private _activeAdapterName As String = Nothing
+    ' Guard flag to prevent two dialog instances being opened simultaneously
     Private _isWifiShareDialogOpen As Boolean = False
+    ' Reference to the currently open dialog (null when no dialog is visible).
     Private _activeWifiShareDialog As WifiShareForm = Nothing
 
     Public Sub New()
